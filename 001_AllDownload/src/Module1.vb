@@ -7,7 +7,7 @@ Module Module1
  Public ReleaseType As String = "beta"
  Public doc As XmlDocument = New XmlDocument()
  Private asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
- Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.GetName().CodeBase)
+ Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.Location)
  Public WorkDir As String = stCurrentDir & "\cache"
  Public Disconnecter As String = stCurrentDir & "\disconnect.exe"
  Public orgXmlPath As String = WorkDir & "\recv.rss"
@@ -29,7 +29,7 @@ Module Module1
   ' オブジェクトの生成
   reg = New Regex(SkipRegex)
 
-  i = 0
+  i = 1
   c = 0
   doc.Load(orgXmlPath)
 
@@ -38,7 +38,8 @@ Module Module1
 
 
   ' The title nodes only set how many times the loop runs; each field is read again through
-  ' GetXMLText using the counter i.
+  ' GetXMLText using the counter i, which starts at 1 because XPath positions do: item[1] is
+  ' saved as 1.htm, the name that the reader opens for its first article.
   For Each ItemNode In ItemList
    Dim Encode As Text.Encoding
    Dim TargetUri As String
@@ -121,7 +122,7 @@ Module Module1
 
  Sub LoadSettings()
   Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-  Dim stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.GetName().CodeBase)
+  Dim stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.Location)
   Dim settingsPath As String
   Dim xdoc As XmlDocument
   settingsPath = stCurrentDir & "\WIS2.exe.config"
@@ -253,69 +254,3 @@ Module Module1
  End Sub
 
 End Module
-
- Friend Class PowerState
-
-  <DllImport("coredll.dll", EntryPoint:="PowerPolicyNotify", CharSet:=CharSet.Unicode)> _
-  Public Shared Function PowerPolicyNotify(ByVal dwMessage As Integer, ByVal dwData As Integer) As Boolean
-  End Function
-
-  <DllImport("coredll.dll", EntryPoint:="SetSystemPowerState", SetLastError:=True)> _
-  Public Shared Function SetSystemPowerState (ByVal psState As String, ByVal StateFlags As Integer, ByVal Options As Integer)As Integer
-  End Function
-
-  Enum PPN_Message As Integer
-   PPN_REEVALUATESTATE = 1
-   PPN_POWERCHANGE = 2
-   PPN_UNATTENDEDMODE = 3
-   PPN_OEMBASE = 65536
-   PPN_SUSPENDKEYPRESSED = 4
-   PPN_SUSPENDKEYRELEASED = 5
-   PPN_APPBUTTONPRESSED = 6
-   PPN_POWERBUTTONPRESSED  = 4
-  End Enum
-  
-  Enum PowerRequirement As Integer
-   POWER_NAME = &H1
-   POWER_FORCE = &H1000
-   POWER_DUMPDW = &H2000 
-  End Enum
-
-  Enum POWER_STATE As Integer
-   POWER_STATE_ON = &H10000
-   POWER_STATE_OFF = &H20000
-   POWER_STATE_CRITICAL = &H40000
-   POWER_STATE_BOOT = &H80000
-   POWER_STATE_IDLE = &H100000
-   POWER_STATE_SUSPEND = &H200000
-   POWER_STATE_UNATTENDED = &H400000
-   POWER_STATE_RESET = &H800000
-   POWER_STATE_USERIDLE = &H1000000
-   POWER_STATE_PASSWORD = &H10000000
-  End Enum
-
-  Sub PowerOn()
-   Dim retValue As Boolean
-   Dim retValue2 As Integer
-   ' Both return values are ignored, so a failed power request does not stop the download.
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_ON, _
-                                   PowerRequirement.POWER_FORCE)
-  End Sub
-
-  Sub SystemReset()
-   Dim retValue As Boolean
-   Dim retValue2 As Integer
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_RESET, _
-                                   PowerRequirement.POWER_FORCE)
-  End Sub
-
-  Sub Idle()
-   Dim retValue As Boolean
-   Dim retValue2 as Integer
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_IDLE, _
-                                   PowerRequirement.POWER_FORCE)
-  End Sub
- End Class
