@@ -23,7 +23,7 @@ Public Class Form1
     '■アセンブリからディレクトリ情報とアプリ名を取得
     Private asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
 
-    Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.GetName.CodeBase)
+    Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.Location)
 
     Private appConfigPath As String = asm.GetName.CodeBase & ".config"
 
@@ -533,6 +533,9 @@ Public Class Form1
         End If
 
         '終了
+        ' The form is disabled from the start, and Mono's Windows Forms ignores Close on a disabled
+        ' form, so it is enabled first.
+        Me.Enabled = True
         Me.Close()
 
     End Sub
@@ -626,6 +629,7 @@ Public Class Form1
         Timer1.Enabled = False
         Timer2.Enabled = False
         Notification1.Visible = False
+        Me.Enabled = True
         Me.Close()
     End Sub
 
