@@ -16,7 +16,7 @@ Public Class Form1
     ''' <summary>
     ''' All working paths are built from the directory of the executing assembly.
     ''' </summary>
-    Private stCurrentDir As String = Path.GetDirectoryName(asm.GetName.CodeBase)
+    Private stCurrentDir As String = Path.GetDirectoryName(asm.Location)
     Public Disconnecter As String = stCurrentDir + "\disconnect.exe"
     Public AllDownloadPath As String = stCurrentDir + "\AllDownload.exe"
     Public ReadmePath As String = stCurrentDir + "\readme.txt"

@@ -251,7 +251,9 @@ Public Class Form2
                         Else
                             pictName = Path.GetFileName(pictFull)
                             If File.Exists(Form1.WorkDir & "\" & pictName) = True Then
-                                pict = New Bitmap(Form1.WorkDir & "\" & pictName)
+                                ' Opened as a stream, which takes the folder path as File does; GDI+ given the
+                                ' name alone misses a path with "\" under Mono.
+                                pict = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
                                 PictureBox1.Image = pict
                             Else
                                 PictureBox1.Image = My.Resources.yareyare1
@@ -377,7 +379,9 @@ Public Class Form2
                         Else
                             pictName = Path.GetFileName(pictFull)
                             If File.Exists(Form1.WorkDir & "\" & pictName) = True Then
-                                pict = New Bitmap(Form1.WorkDir & "\" & pictName)
+                                ' Opened as a stream, which takes the folder path as File does; GDI+ given the
+                                ' name alone misses a path with "\" under Mono.
+                                pict = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
                                 PictureBox1.Image = pict
                             Else
                                 PictureBox1.Image = My.Resources.yareyare1
