@@ -1,0 +1,166 @@
+Public Class ReaderTests
+    Implements IDisposable
+    Private fx As New Fixture
+
+    ''' <summary>The reader's forms as the program joins them: the default instances of My.Forms.</summary>
+    Private Shared Function Forms() As Wis2.My.MyProject.MyForms
+        Return Wis2.My.MyProject.Forms
+    End Function
+
+    Private Shared Sub Pump()
+        For i As Integer = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(30)
+        Next
+    End Sub
+
+    Private Shared Function OpenReader() As Wis2.Form1
+        Fixture.PutFeed()
+        Forms.Form1.Show()
+        Pump()
+        Return Forms.Form1
+    End Function
+
+    Private Shared Function OpenArticle(ByVal index As Integer) As Wis2.Form2
+        Forms.Form2.ComboBox1.SelectedIndex = index
+        Return Forms.Form2
+    End Function
+
+    <Fact>
+    Public Sub ListShowsDecodedTitlesAndPreviewsTheSelection()
+        Dim list As Wis2.Form1 = OpenReader()
+
+        Assert.Equal(7, list.ListBox1.Items.Count)
+        Assert.Equal("株価＜速報＞ ％50 '上昇'", list.ListBox1.Items(1))
+        Assert.Equal("ｶﾞｿﾘﾝ価格が上がりました。" & vbLf & "詳しくは本文で。", list.StatusBar1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewIsCutAt128EscapedCharactersAndShowsTheTextOfTypedItems()
+        Dim list As Wis2.Form1 = OpenReader()
+
+        list.ListBox1.SelectedIndex = 1
+        Pump()
+        ' "%E3%80%90" is 9 characters before decoding and one after: 128 - 9 + 1.
+        Assert.Equal(120, list.StatusBar1.Text.Length)
+        list.ListBox1.SelectedIndex = 5
+        Pump()
+        Assert.Equal("動画のﾆｭｰｽです。", list.StatusBar1.Text)
+        list.ListBox1.SelectedIndex = 6
+        Pump()
+        Assert.Equal("メンテナンスのお知らせ", list.StatusBar1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub NewerFeedIsOfferedOnActivationAndReloaded()
+        Dim log As String = Fixture.CoredllLog()
+        Dim list As Wis2.Form1 = OpenReader()
+        IO.File.SetLastWriteTime(Path.Combine(Fixture.CacheDir, "recv.rss"), Date.Now.AddMinutes(1))
+
+        Fixture.AnswerMessageBox(DialogResult.Yes)
+        Fixture.Raise(list, "Form1_Activated")
+
+        Assert.Equal(7, list.ListBox1.Items.Count)
+        Assert.Equal(7, Forms.Form2.ComboBox1.Items.Count)
+        Assert.Equal("keybd_event key=0x1C down" & vbLf & "keybd_event key=0x1C up" & vbLf, IO.File.ReadAllText(log))
+    End Sub
+
+    <Fact>
+    Public Sub ArticleShowsPreviewWithDatePicturesVideoAndHtmlContent()
+        OpenReader()
+        Dim article As Wis2.Form2 = OpenArticle(0)
+        Assert.Equal("[ 1 / 7 ]", article.Label1.Text)
+        Assert.StartsWith("【ｶﾞｿﾘﾝ価格 ＆ 物価ﾃﾞｰﾀ】" & vbCrLf & vbCrLf & "ｶﾞｿﾘﾝ価格が上がりました。", article.TextBox1.Text)
+        Assert.EndsWith("(Tue, 15 Dec 2026 08:00:00 +0900)", article.TextBox1.Text)
+
+        IO.File.Copy(Path.Combine(Fixture.ServerDir, "weather.png"), Path.Combine(Fixture.CacheDir, "weather.png"))
+        OpenArticle(3)
+        Assert.Equal(32, article.PictureBox1.Image.Width)
+        IO.File.Delete(Path.Combine(Fixture.CacheDir, "weather.png"))
+        OpenArticle(2)
+        OpenArticle(3)
+        Assert.Equal(240, article.PictureBox1.Image.Width)
+        Assert.False(article.MenuItem4.Enabled)
+
+        OpenArticle(5)
+        Assert.True(article.MenuItem12.Enabled)
+        Assert.Contains(vbCrLf & "動画のﾆｭｰｽです。" & vbCrLf, article.TextBox1.Text)
+        Assert.DoesNotContain("URL:", article.TextBox1.Text)
+
+        OpenArticle(6)
+        Assert.Contains("≪おしらせ≫" & vbCrLf & "メンテナンスのお知らせ" & vbCrLf & "夜間に停止します。", article.TextBox1.Text)
+
+        IO.File.Copy(Path.Combine(Fixture.ServerDir, "willcom.eml"), Path.Combine(Fixture.CacheDir, "willcom.eml"))
+        OpenArticle(4)
+        Dim content As String = Fixture.ReadSJIS(Path.Combine(Fixture.CacheDir, "contents.eht"))
+        Assert.Contains("<font size=""4"">ウィルコムからのお知らせです。</font><p>", content)
+        Assert.DoesNotContain("------", content)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadSavesTheLinkedPageShowsItsStoryAndDisconnects()
+        Dim list As Wis2.Form1 = OpenReader()
+        Dim marker As String = Path.Combine(Fixture.CacheDir, "disconnected")
+        list.Disconnecter = Fixture.MarkerScript(marker)
+        Dim article As Wis2.Form2 = OpenArticle(0)
+
+        article.MenuItem4.PerformClick()
+
+        Assert.True(IO.File.Exists(Path.Combine(Fixture.CacheDir, "1.htm")))
+        Assert.Contains("物価にも影響" & vbCrLf & "ﾃﾞｰﾀは&lt;速報&gt;です。" & vbCrLf & "本文の二行目です。", article.TextBox1.Text)
+        Assert.DoesNotContain("広告", article.TextBox1.Text)
+        Assert.True(Fixture.WaitFor(marker))
+
+        ' Opened again, the article shows the saved story, and MenuItem6 goes back to the feed text.
+        OpenArticle(1)
+        OpenArticle(0)
+        Assert.Equal("ダウンロード済み", article.Label2.Text)
+        Assert.Contains("ﾃﾞｰﾀは&lt;速報&gt;です。", article.TextBox1.Text)
+        article.MenuItem6.PerformClick()
+        Assert.Contains("ｶﾞｿﾘﾝ価格が上がりました。", article.TextBox1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRemovesTheDownloadedArticles()
+        Dim list As Wis2.Form1 = OpenReader()
+        IO.File.WriteAllText(Path.Combine(Fixture.CacheDir, "1.htm"), "x")
+        IO.File.WriteAllText(Path.Combine(Fixture.CacheDir, "2.htm"), "x")
+
+        Fixture.AnswerMessageBox(DialogResult.Yes)
+        list.MenuItem12.PerformClick()
+
+        Assert.Empty(Directory.GetFiles(Fixture.CacheDir, "*.htm"))
+        Assert.True(IO.File.Exists(Path.Combine(Fixture.CacheDir, "recv.rss")))
+    End Sub
+
+    <Fact>
+    Public Sub NextStepsAsNextReverseSaysAndClosesAtTheEnds()
+        Dim list As Wis2.Form1 = OpenReader()
+        Forms.Form3.NextReverse = 0
+        Dim article As Wis2.Form2 = OpenArticle(5)
+        article.MenuItem14.PerformClick()
+        Assert.Equal(6, article.ComboBox1.SelectedIndex)
+        Assert.Equal(DialogResult.None, article.DialogResult)
+        article.MenuItem14.PerformClick()
+        Assert.Equal(DialogResult.OK, article.DialogResult)
+
+        ' Closed before it was shown, the article screen is gone; MenuItem5 fills the new one.
+        list.MenuItem5.PerformClick()
+        Forms.Form3.NextReverse = 1
+        article = OpenArticle(1)
+        article.MenuItem14.PerformClick()
+        Assert.Equal(0, article.ComboBox1.SelectedIndex)
+        article.MenuItem15.PerformClick()
+        Assert.Equal(1, article.ComboBox1.SelectedIndex)
+        article.MenuItem14.PerformClick()
+        article.MenuItem14.PerformClick()
+        Assert.Equal(DialogResult.OK, article.DialogResult)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Forms.Form2 = Nothing
+        Forms.Form3 = Nothing
+        Forms.Form1 = Nothing
+        fx.Dispose()
+    End Sub
+End Class
