@@ -30,7 +30,10 @@ Public Class AgentTests
     <Fact>
     Public Sub BookingBooksEnabledSlotsAtTheirNextTimeAndCancelsTheOthers()
         Dim log As String = Fixture.CoredllLog()
-        Dim agent As W_InfoAgent.Form1 = NewAgent()
+        Dim agent As New W_InfoAgent.Form1
+        agent.Show()
+        agent.Timer1.Enabled = False
+        agent.UseNotification = False
         ' Slot 1 is still ahead today (unless the test runs in the last minute of the day), slot 3
         ' is already past and goes to tomorrow, slot 2 is off.
         agent.EnableUpdate1 = True
@@ -92,6 +95,19 @@ Public Class AgentTests
 
         Assert.Equal(3, fx.RequestsFor("/rss.asp").Count)
         Assert.False(IO.File.Exists(Path.Combine(Fixture.CacheDir, "recv.rss")))
+    End Sub
+
+    <Fact>
+    Public Sub CancelClosesAtOnceAndBooksNothing()
+        Dim log As String = Fixture.CoredllLog()
+        Dim agent As W_InfoAgent.Form1 = NewAgent()
+        Fixture.Raise(agent, "Form1_Load")
+
+        agent.MenuItem1.PerformClick()
+
+        Assert.True(agent.IsDisposed)
+        Assert.False(agent.Timer1.Enabled)
+        Assert.False(IO.File.Exists(log))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -10,9 +10,9 @@ Public Class AllDownloadTests
 
         Module1.Main()
 
-        ' Items 1, 2 and 6 qualify; 3 matches SkipRegex, 4 and 5 have a category, 7 has no pubDate.
+        ' Items 1, 2 and the last, 7, qualify; 3 matches SkipRegex, 4 and 5 have a category, 6 has no pubDate.
         Dim saved = Directory.GetFiles(Fixture.CacheDir, "*.htm").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f)
-        Assert.Equal({"1.htm", "2.htm", "6.htm"}, saved)
+        Assert.Equal({"1.htm", "2.htm", "7.htm"}, saved)
         Dim page As String = Fixture.ReadSJIS(Path.Combine(Fixture.CacheDir, "1.htm"))
         Assert.Contains("ガソリン価格が上昇 ＆ 物価にも影響", page)
         Assert.Contains("データは＜速報＞です。", page)

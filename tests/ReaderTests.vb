@@ -43,10 +43,10 @@ Public Class ReaderTests
         Pump()
         ' "%E3%80%90" is 9 characters before decoding and one after: 128 - 9 + 1.
         Assert.Equal(120, list.StatusBar1.Text.Length)
-        list.ListBox1.SelectedIndex = 5
+        list.ListBox1.SelectedIndex = 6
         Pump()
         Assert.Equal("動画のﾆｭｰｽです。", list.StatusBar1.Text)
-        list.ListBox1.SelectedIndex = 6
+        list.ListBox1.SelectedIndex = 5
         Pump()
         Assert.Equal("メンテナンスのお知らせ", list.StatusBar1.Text)
     End Sub
@@ -82,12 +82,12 @@ Public Class ReaderTests
         Assert.Equal(240, article.PictureBox1.Image.Width)
         Assert.False(article.MenuItem4.Enabled)
 
-        OpenArticle(5)
+        OpenArticle(6)
         Assert.True(article.MenuItem12.Enabled)
         Assert.Contains(vbCrLf & "動画のﾆｭｰｽです。" & vbCrLf, article.TextBox1.Text)
         Assert.DoesNotContain("URL:", article.TextBox1.Text)
 
-        OpenArticle(6)
+        OpenArticle(5)
         Assert.Contains("≪おしらせ≫" & vbCrLf & "メンテナンスのお知らせ" & vbCrLf & "夜間に停止します。", article.TextBox1.Text)
 
         IO.File.Copy(Path.Combine(Fixture.ServerDir, "willcom.eml"), Path.Combine(Fixture.CacheDir, "willcom.eml"))

@@ -40,16 +40,16 @@
 <enclosure url="http://127.0.0.1:8931/willcom.eml" type="message/rfc822" />
 </item>
 <item>
+<title>サービスのお知らせ</title>
+<link>http://127.0.0.1:8931/topic.htm</link>
+<description>Type%3ATopic\r\nメンテナンスのお知らせ\r\n夜間に停止します。</description>
+<category></category>
+</item>
+<item>
 <title>動画ニュース</title>
 <link>http://127.0.0.1:8931/news3.htm</link>
 <description>Type%3AStream\r\nURL:mms%3A%2F%2F127.0.0.1%2Fvideo.wmv\r\n動画のﾆｭｰｽです。</description>
 <pubDate>Tue, 15 Dec 2026 08:00:00 +0900</pubDate>
-<category></category>
-</item>
-<item>
-<title>サービスのお知らせ</title>
-<link>http://127.0.0.1:8931/topic.htm</link>
-<description>Type%3ATopic\r\nメンテナンスのお知らせ\r\n夜間に停止します。</description>
 <category></category>
 </item>
 </channel>
