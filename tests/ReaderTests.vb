@@ -157,6 +157,73 @@ Public Class ReaderTests
         Assert.Equal(DialogResult.OK, article.DialogResult)
     End Sub
 
+    <Fact>
+    Public Sub ListKeysWrapAtTheEndsAndPageByRLScrollAmount()
+        Dim list As Wis2.Form1 = OpenReader()
+        Forms.Form3.RLScrollAmount = 2
+        Dim press = Sub(key As Keys) Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(key))
+
+        list.ListBox1.SelectedIndex = 6
+        press(Keys.Down)
+        Assert.Equal(0, list.ListBox1.SelectedIndex)
+        press(Keys.Up)
+        Assert.Equal(6, list.ListBox1.SelectedIndex)
+        list.ListBox1.SelectedIndex = 0
+        press(Keys.Right)
+        Assert.Equal(2, list.ListBox1.SelectedIndex)
+        list.ListBox1.SelectedIndex = 5
+        press(Keys.Right)
+        Assert.Equal(6, list.ListBox1.SelectedIndex)
+        press(Keys.Left)
+        Assert.Equal(4, list.ListBox1.SelectedIndex)
+        list.ListBox1.SelectedIndex = 1
+        press(Keys.Left)
+        Assert.Equal(0, list.ListBox1.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub EnterInTheTitleListClosesTheArticleOnItsRow()
+        Dim list As Wis2.Form1 = OpenReader()
+        list.ListBox1.SelectedIndex = 3
+        Dim article As Wis2.Form2 = Forms.Form2
+        ' The Enter reaches the open article as the display delivers it: a WM_CHAR to the combo.
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Dim m As Message = Message.Create(article.ComboBox1.Handle, &H102, New IntPtr(13), IntPtr.Zero)
+                               GetType(ComboBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(article.ComboBox1, New Object() {m})
+                           End Sub
+        t.Start()
+        Fixture.Raise(list, "ListBox1_KeyPress", New KeyPressEventArgs(Chr(13)))
+        Fixture.Raise(article, "Form2_Deactivate")
+
+        Assert.Equal(3, list.ListBox1.SelectedIndex)
+        Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(Keys.Up))
+        Assert.Equal(2, list.ListBox1.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub TextKeysMoveTheCaretByDescriptionAmountAndOnceByTheCrawlAmount()
+        OpenReader()
+        Dim article As Wis2.Form2 = OpenArticle(1)
+        Forms.Form3.DescriptionAmount = 10
+        Forms.Form3.DescriptionXcrawlAmount = 30
+        Forms.Form3.XcrawlScrollFlag = True
+        Dim down = Sub() Fixture.Raise(article, "TextBox1_KeyDown", New KeyEventArgs(Keys.Down))
+
+        article.TextBox1.SelectionStart = 0
+        down()
+        Assert.Equal(10, article.TextBox1.SelectionStart)
+        Fixture.Raise(article, "TextBox1_KeyUp", New KeyEventArgs(CType(131, Keys)))
+        down()
+        Assert.Equal(40, article.TextBox1.SelectionStart)
+        down()
+        Assert.Equal(50, article.TextBox1.SelectionStart)
+        article.TextBox1.SelectionStart = article.TextBox1.TextLength - 5
+        down()
+        Assert.Equal(article.TextBox1.TextLength, article.TextBox1.SelectionStart)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Forms.Form2 = Nothing
         Forms.Form3 = Nothing

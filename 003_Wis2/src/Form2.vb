@@ -94,6 +94,9 @@ Public Class Form2
             If e.KeyChar = Chr(13) Then
                 DialogResult = DialogResult.OK
                 Me.Close()
+                ' Handled, so that the combo's text box does not take the Enter and clear the
+                ' selection that Form2_Deactivate hands to Form1's list.
+                e.Handled = True
             End If
         End If
     End Sub
