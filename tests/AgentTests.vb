@@ -22,9 +22,43 @@ Public Class AgentTests
         Assert.Matches("^/rss.asp\?ID=\d{12} FeedBase Middle \(WS027SH\)$", fx.RequestsFor("/rss.asp").Single())
 
         ' A second run finds the image in the cache and does not fetch it again.
-        Fixture.Raise(NewAgent(), "Timer1_Tick")
+        agent = NewAgent()
+        agent.ProofManualUpdate = True
+        Fixture.Raise(agent, "Timer1_Tick")
         Assert.Single(fx.RequestsFor("/weather.png"))
         Assert.Equal(2, fx.RequestsFor("/willcom.eml").Count)
+        Assert.Matches("^/rss.asp\?ID=\d{12}&mode=manual ", fx.RequestsFor("/rss.asp")(1))
+    End Sub
+
+    <Fact>
+    Public Sub ImageBrokenPartwayLeavesNoFileToPassForTheCachedOne()
+        ' The feed is not answered, so the run reads the copy that an earlier run left. Its image
+        ' server sends half the picture and then drops the line.
+        fx.FailWith = 500
+        IO.File.WriteAllText(Path.Combine(Fixture.CacheDir, "recv.rss"), "<rss><channel><item><image><url>http://127.0.0.1:8932/cut.png</url></image></item></channel></rss>")
+        Dim server As New Sockets.TcpListener(IPAddress.Loopback, 8932)
+        server.Start()
+        Dim t As New Threading.Thread(Sub()
+                                          Try
+                                              Dim sock As Sockets.Socket = server.AcceptSocket()
+                                              sock.Receive(New Byte(1023) {})
+                                              sock.Send(Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 2000" & vbCrLf & vbCrLf))
+                                              sock.Send(New Byte(999) {})
+                                              Threading.Thread.Sleep(500)
+                                              ' Closed at once, without lingering: the line is reset.
+                                              sock.LingerState = New Sockets.LingerOption(True, 0)
+                                              sock.Close()
+                                          Catch ex As Exception
+                                          End Try
+                                      End Sub)
+        t.Start()
+        Dim agent As W_InfoAgent.Form1 = NewAgent()
+        agent.DownloadRetry = 0
+
+        Fixture.Raise(agent, "Timer1_Tick")
+
+        server.Stop()
+        Assert.False(IO.File.Exists(Path.Combine(Fixture.CacheDir, "cut.png")))
     End Sub
 
     <Fact>

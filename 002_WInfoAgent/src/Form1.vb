@@ -198,6 +198,7 @@ Public Class Form1
                 PushURL = "http://rss1.w-info.jp/rss1/rss.asp"
             Else
                 PushURL = CType(reg.GetValue("PushUrl"), String)
+                reg.Close()
             End If
 
             ' Any query string in the stored URL is dropped, and only the part before the first
@@ -229,7 +230,8 @@ Public Class Form1
             'mode=manual(プロキシ作成者の挙動を模倣してマニュアル対応をエミュレートする)
             '===============================================================================
             If ProofManualUpdate = True Then
-                PushURL = PushURL & "?mode=manual"
+                ' The date ID, when sent, has already begun the query with "?".
+                PushURL = PushURL & If(NoDateTimeID = False, "&", "?") & "mode=manual"
             End If
 
             '■ダウンロード
@@ -341,6 +343,9 @@ Public Class Form1
                                         End Using
                                     End Using
                                 Catch ex As System.Exception
+                                    ' The part that a broken transfer left is removed; later runs
+                                    ' would take it for the cached image.
+                                    File.Delete(TmpDir & "\" & ImageFile)
                                     If UseNotification = True Then
                                         Notification1.Text = "ダウンロード中にエラーが発生しました。<br>" & _
                                                              "リトライしています... "
@@ -448,6 +453,7 @@ Public Class Form1
                 Dim startInfo As New ProcessStartInfo
                 startInfo.FileName = Disconnecter
                 Dim myProcess As Process = Process.Start(startInfo)
+                If myProcess IsNot Nothing Then myProcess.Dispose()
             End If
         End If
 
