@@ -5,6 +5,7 @@ Public Class AllDownloadTests
     <Fact>
     Public Sub SavesEachEligibleItemAsItsNumberAndDisconnects()
         Fixture.PutFeed()
+        Dim log As String = Fixture.CoredllLog()
         Dim marker As String = Path.Combine(Fixture.CacheDir, "disconnected")
         Module1.Disconnecter = Fixture.MarkerScript(marker)
 
@@ -19,6 +20,10 @@ Public Class AllDownloadTests
         Assert.Empty(fx.RequestsFor("/skip.htm"))
         Assert.Empty(fx.RequestsFor("/topic.htm"))
         Assert.True(Fixture.WaitFor(marker))
+        ' Each attempt's request for unattended mode is released again.
+        Dim calls As String = IO.File.ReadAllText(log)
+        Assert.Equal(3, RegularExpressions.Regex.Matches(calls, "message=3 data=1").Count)
+        Assert.Equal(3, RegularExpressions.Regex.Matches(calls, "message=3 data=0").Count)
     End Sub
 
     <Fact>

@@ -95,6 +95,12 @@ Public Class ReaderTests
         Dim content As String = Fixture.ReadSJIS(Path.Combine(Fixture.CacheDir, "contents.eht"))
         Assert.Contains("<font size=""4"">ウィルコムからのお知らせです。</font><p>", content)
         Assert.DoesNotContain("------", content)
+
+        ' A content file without the DOCTYPE line is shown whole.
+        IO.File.WriteAllText(Path.Combine(Fixture.CacheDir, "willcom.eml"), "<html><body>お知らせ</body></html>", Fixture.SJIS)
+        OpenArticle(3)
+        OpenArticle(4)
+        Assert.Equal("<html><body>お知らせ</body></html>", Fixture.ReadSJIS(Path.Combine(Fixture.CacheDir, "contents.eht")))
     End Sub
 
     <Fact>
@@ -118,6 +124,36 @@ Public Class ReaderTests
         Assert.Contains("ﾃﾞｰﾀは&lt;速報&gt;です。", article.TextBox1.Text)
         article.MenuItem6.PerformClick()
         Assert.Contains("ｶﾞｿﾘﾝ価格が上がりました。", article.TextBox1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub RemovedOrEmptyFeedIsReloadedAndTheEmptyListTakesKeys()
+        Dim list As Wis2.Form1 = OpenReader()
+        ' An update removed recv.rss and failed: the reload reads the working copy again.
+        IO.File.Delete(Path.Combine(Fixture.CacheDir, "recv.rss"))
+        list.MenuItem5.PerformClick()
+        Assert.Equal(7, list.ListBox1.Items.Count)
+
+        ' A newer feed without items is taken at the prompt, and the list keys leave the empty list.
+        IO.File.WriteAllText(Path.Combine(Fixture.CacheDir, "recv.rss"), "<rss><channel></channel></rss>")
+        IO.File.SetLastWriteTime(Path.Combine(Fixture.CacheDir, "recv.rss"), Date.Now.AddMinutes(1))
+        Fixture.AnswerMessageBox(DialogResult.Yes)
+        Fixture.Raise(list, "Form1_Activated")
+        For Each key As Keys In {Keys.Down, Keys.Up, Keys.Left}
+            Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(key))
+        Next
+        Assert.Empty(list.ListBox1.Items)
+        Assert.Equal(-1, list.ListBox1.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub StandbyReleasesTheUnattendedModeItAsksFor()
+        Dim log As String = Fixture.CoredllLog()
+        Dim list As Wis2.Form1 = OpenReader()
+
+        list.MenuItem20.PerformClick()
+
+        Assert.Contains("PowerPolicyNotify message=3 data=1" & vbLf & "SetSystemPowerState state=(null) flags=0x200000 options=0x1000" & vbLf & "PowerPolicyNotify message=3 data=0" & vbLf, IO.File.ReadAllText(log))
     End Sub
 
     <Fact>

@@ -45,6 +45,8 @@
    retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
    retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_ON, _
                                    PowerRequirement.POWER_FORCE)
+   ' The unattended-mode request is released again once the state is set.
+   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
 
   Sub SystemReset()
@@ -53,6 +55,7 @@
    retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
    retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_RESET, _
                                    PowerRequirement.POWER_FORCE)
+   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
 
   Sub Idle()
@@ -61,5 +64,6 @@
    retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
    retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_IDLE, _
                                    PowerRequirement.POWER_FORCE)
+   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
  End Class

@@ -115,7 +115,7 @@ Public Class Form1
                 If MessageBox.Show("最新の記事が見つかりました。" + ControlChars.CrLf + "記事一覧を更新します。", "W+Info Snatcher", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                     RegetTitle()
 
-                    ListBox1.SelectedIndex = 0
+                    If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = 0
                 End If
 
                 AddHandler Activated, AddressOf Me.Form1_Activated
@@ -135,9 +135,9 @@ Public Class Form1
     Private Sub ListBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyDown
         Select Case e.KeyCode
             Case Keys.Down
-                ' Single steps are skipped while XcrawlFlag is set or Timer1 is running. Otherwise
-                ' stepping wraps from the last item to the first.
-                If XcrawlFlag = False And Timer1.Enabled = False Then
+                ' Single steps are skipped while XcrawlFlag is set or Timer1 is running, and in an
+                ' empty list. Otherwise stepping wraps from the last item to the first.
+                If XcrawlFlag = False And Timer1.Enabled = False And ListBox1.Items.Count > 0 Then
                     If ListBox1.SelectedIndex = ListBox1.Items.Count - 1 Then
                         ListBox1.SelectedIndex = 0
                     Else
@@ -149,7 +149,7 @@ Public Class Form1
 
                 e.Handled = True
             Case Keys.Up
-                If XcrawlFlag = False And Timer1.Enabled = False Then
+                If XcrawlFlag = False And Timer1.Enabled = False And ListBox1.Items.Count > 0 Then
                     ' Stepping up from index 0 wraps to the last item.
                     If ListBox1.SelectedIndex = 0 Then
                         Try
@@ -178,7 +178,6 @@ Public Class Form1
                     ' moves to 15. Index 14 or higher jumps to 19.
                     If ListBox1.SelectedIndex < ListBox1.Items.Count - (Form3.RLScrollAmount + 1) Then
                         ListBox1.SelectedIndex += Form3.RLScrollAmount
-                        ListBox1.TopIndex += Form3.RLScrollAmount
                     Else
                         ListBox1.SelectedIndex = ListBox1.Items.Count - 1
                     End If
@@ -190,7 +189,7 @@ Public Class Form1
 
                 e.Handled = True
             Case Keys.Left
-                If Form3.RLChangeFlag = False Then
+                If Form3.RLChangeFlag = False And ListBox1.Items.Count > 0 Then
                     ' Example with amount 5: index 8 moves to 3. Index 5 or lower goes to 0.
                     If ListBox1.SelectedIndex > Form3.RLScrollAmount Then
                         ListBox1.SelectedIndex -= Form3.RLScrollAmount
@@ -246,7 +245,7 @@ Public Class Form1
 
                 e.Handled = True
             Case Keys.Up
-                If XcrawlFlag = True Then
+                If XcrawlFlag = True And ListBox1.Items.Count > 0 Then
                     For x As Integer = 1 To Form3.XcrawlScrollAmount
                         If ListBox1.TopIndex = 0 Then
                             Exit For
@@ -366,14 +365,15 @@ Public Class Form1
         ListBox1.Items.Clear()
         Form2.ComboBox1.Items.Clear()
 
-        File.Copy(orgXmlPath, XmlPath, True)
+        ' Without recv.rss (an update that removed it and failed), the working copy is read again.
+        If File.Exists(orgXmlPath) Then File.Copy(orgXmlPath, XmlPath, True)
 
         ReadXmlTitle(XmlPath)
 
         'FocusをListBox1へ移す
         Me.ListBox1.Focus()
 
-        ListBox1.SelectedIndex = 0
+        If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = 0
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click

@@ -310,16 +310,15 @@ Public Class Form2
 
 
                         Dim asd() As String
-                        ' The file must contain this exact DOCTYPE line, matched
-                        ' case-insensitively. Only the text between its first and any second
-                        ' occurrence is kept.
+                        ' Only the text between the first and any second occurrence of this
+                        ' DOCTYPE line, matched case-insensitively, is kept. A file without the
+                        ' line is kept whole.
                         asd = Split(source, "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">", -1, CompareMethod.Text)
                         Dim str As New StringBuilder
-                        str.Insert(0, asd(1), 1)
-                        ' Every "3D" in the text is removed, which turns quoted-printable "=3D"
-                        ' back into "=". The next lines turn "=1B" into ESC and drop soft line
-                        ' breaks.
-                        str.Replace("3D", "")
+                        str.Insert(0, asd(Math.Min(1, UBound(asd))), 1)
+                        ' Quoted-printable "=3D" turns back into "=". The next lines turn "=1B"
+                        ' into ESC and drop soft line breaks.
+                        str.Replace("=3D", "=")
                         str.Replace("=1B", Chr(27))
                         str.Replace("=" & Chr(13) & Chr(10), "")
                         str.Replace("=20" & Chr(13) & Chr(10), " ")
@@ -415,6 +414,8 @@ Public Class Form2
             Dim source As String = sr.ReadToEnd
             sr.Close()
             'もしHTMLが日付用ファイルだったら
+            ' An item without a category element is converted as one with an empty category.
+            If XmlNodeList.Count = 0 Then HTMLConv(source)
             For Each node In XmlNodeList
                 If node.InnerText = "" Then
                     HTMLConv(source)
@@ -497,8 +498,8 @@ Public Class Form2
         End If
 
 
-        ' When there are several pubDate nodes, the last one wins. With none, listDescription
-        ' keeps its previous value.
+        ' When there are several pubDate nodes, the last one wins. With none, the date is empty.
+        listDescription = ""
         pubDate = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/pubDate")
         For Each node In pubDate
             listDescription = node.InnerText
@@ -737,10 +738,11 @@ Public Class Form2
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
         Dim index As Integer = ComboBox1.SelectedIndex + 1
         Dim psi As New System.Diagnostics.ProcessStartInfo()
-        ' The body is the whole text box, including the title and date lines.
+        ' The body is the whole text box, including the title and date lines. Both fields are
+        ' percent-encoded, so that "&", "#" and line breaks stay inside them.
         psi.FileName = "mailto:?subject=" & _
-            ComboBox1.SelectedItem.ToString() & _
-            "&body=" & TextBox1.Text
+            Uri.EscapeDataString(ComboBox1.SelectedItem.ToString()) & _
+            "&body=" & Uri.EscapeDataString(TextBox1.Text)
         Dim p As System.Diagnostics.Process = _
             System.Diagnostics.Process.Start(psi)
     End Sub

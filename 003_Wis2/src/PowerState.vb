@@ -55,6 +55,8 @@ Class PowerState
         ' 65536 is PowerStateFlag.POWER_STATE_ON and 4096 is PowerRequirement.POWER_FORCE. With no
         ' state name, the flag alone selects the state.
         Ret = SetSystemPowerState(Nothing, 65536, 4096)
+        ' The unattended-mode request is released again once the state is set.
+        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub SystemReset()
@@ -62,6 +64,7 @@ Class PowerState
         Dim Ret As Integer
         ' 8388608 is POWER_STATE_RESET, forced with POWER_FORCE (4096).
         Ret = SetSystemPowerState(Nothing, 8388608, 4096)
+        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub Standby()
@@ -69,5 +72,6 @@ Class PowerState
         Dim Ret As Integer
         ' 2097152 is POWER_STATE_SUSPEND, forced with POWER_FORCE (4096).
         Ret = SetSystemPowerState(Nothing, 2097152, 4096)
+        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 End Class
