@@ -20,7 +20,6 @@ Module Module1
   Dim ItemNode As XmlNode
   Dim reg As Regex 
   Dim match As Match
-  Dim xmlPath As String = Nothing
 
   ' Settings load before the Regex is built, so a SkipRegex from the config file replaces the
   ' default pattern.
@@ -55,17 +54,17 @@ Module Module1
 
     ' A description that matches SkipRegex anywhere is skipped, because the pattern is wrapped in
     ' .* on both sides.
-    If True <> match.Success Then
+    If Not match.Success Then
      c = 0
      ' c counts from 0 to 5, so there are at most six attempts per item. A failed attempt is
      ' swallowed and simply retried.
      Do Until c > 5
 
-      Dim stateTest As PowerState
-      stateTest = New PowerState
+      Dim Pstate As PowerState
+      Pstate = New PowerState
       ' The device is forced to the on state before every attempt, so it stays awake while the
       ' request runs.
-      stateTest.PowerOn()
+      Pstate.PowerOn()
 
       Try
 
@@ -101,8 +100,7 @@ Module Module1
   If AutoDisconnect = True Then
    Dim ps As New ProcessStartInfo
    ps.FileName = Disconnecter
-   Dim app As Process
-   app = Process.Start(ps)
+   Process.Start(ps)
   End If
 
  End Sub
@@ -121,8 +119,6 @@ Module Module1
  End Function
 
  Sub LoadSettings()
-  Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-  Dim stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.Location)
   Dim settingsPath As String
   Dim xdoc As XmlDocument
   settingsPath = stCurrentDir & "\WIS2.exe.config"
@@ -130,8 +126,7 @@ Module Module1
   xdoc = New XmlDocument()
   xdoc.Load(settingsPath)
 
-  Dim jsonRoot, node As XmlNode
-  jsonRoot = xdoc("configuration")("appSettings")
+  Dim node As XmlNode
 
   For Each node In xdoc("configuration")("appSettings")
    If node.Name = "add" Then
@@ -141,7 +136,7 @@ Module Module1
      Case "AutoDisconnect"
       AutoDisconnect = CBool(node.Attributes.GetNamedItem("value").Value)
      Case "SkipRegex"
-      SkipRegex = CStr(node.Attributes.GetNamedItem("value").Value)
+      SkipRegex = node.Attributes.GetNamedItem("value").Value
     End Select
    End If
   Next

@@ -39,31 +39,25 @@
   End Enum
 
   Sub PowerOn()
-   Dim retValue As Boolean
-   Dim retValue2 As Integer
    ' Both return values are ignored, so a failed power request does not stop the download.
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_ON, _
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+   SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_ON, _
                                    PowerRequirement.POWER_FORCE)
    ' The unattended-mode request is released again once the state is set.
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
 
   Sub SystemReset()
-   Dim retValue As Boolean
-   Dim retValue2 As Integer
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_RESET, _
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+   SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_RESET, _
                                    PowerRequirement.POWER_FORCE)
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
 
   Sub Idle()
-   Dim retValue As Boolean
-   Dim retValue2 as Integer
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-   retValue2 = SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_IDLE, _
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+   SetSystemPowerState(vbNullString, POWER_STATE.POWER_STATE_IDLE, _
                                    PowerRequirement.POWER_FORCE)
-   retValue = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+   PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
   End Sub
  End Class
