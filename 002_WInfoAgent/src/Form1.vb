@@ -101,11 +101,11 @@ Public Class Form1
 #End Region
 
 
-    '-----------------------------------------Form1 로드시의 처리
+    '-----------------------------------------Form1 起動時の処理
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         LoadSettings()
 
-        Dim i As String
+        Dim strFile As String
         Dim strFiles() As String
 
         If WakeupDisplayPoweron = True Then
@@ -123,21 +123,21 @@ Public Class Form1
 
         '■htmを削除する
         strFiles = Directory.GetFiles(TmpDir, "*.htm")
-        For Each i In strFiles
-            File.Delete(i)
+        For Each strFile In strFiles
+            File.Delete(strFile)
         Next
 
         '■古いキャッシュ取得
         '  指定時間前のファイルを削除
         '  但し FileInfo.CreationTime(セキュリティ情報) 作成時間は +- 4～6時間ずれているので使用禁止
         strFiles = Directory.GetFiles(TmpDir, "*.*")
-        For Each i In strFiles
+        For Each strFile In strFiles
             ' The cutoff is midnight at the start of the day DiskCacheLife days back. With the
             ' default of 3, a run at any hour keeps files last written on or after that day. A
             ' value of 0 removes everything not written today. This sweep also covers recv.rss and
             ' images.
-            If File.GetLastWriteTime(i) < _
-                    (DateTime.Today.AddDays(-DiskCacheLife)) Then File.Delete(i)
+            If File.GetLastWriteTime(strFile) < _
+                    (DateTime.Today.AddDays(-DiskCacheLife)) Then File.Delete(strFile)
         Next
 
         '■更新中の告知
@@ -203,26 +203,24 @@ Public Class Form1
 
             ' Any query string in the stored URL is dropped, and only the part before the first
             ' "?" is kept. Without a "?", Split returns the whole URL as the single element.
-            Dim temp() As String = Split(PushURL, "?", -1, CompareMethod.Text)
-
-            PushURL = temp(0)
+            PushURL = Split(PushURL, "?", -1, CompareMethod.Text)(0)
 
 #Region "日時IDを付加する"
             If NoDateTimeID = False Then
                 Dim dte As Date = Date.Now
-                Dim tmpStr() As String = {dte.Year.ToString, dte.Month.ToString, dte.Day.ToString, _
+                Dim DateParts() As String = {dte.Year.ToString, dte.Month.ToString, dte.Day.ToString, _
                                           dte.Hour.ToString, dte.Minute.ToString}
-                Dim sReturnID As String
-                Dim sReturn As String = ""
-                For Each sReturnID In tmpStr
+                Dim sPart As String
+                Dim sDateID As String = ""
+                For Each sPart In DateParts
                     ' Single-digit parts are zero-padded. For example, month 3, day 7 and time
                     ' 9:05 give "03", "07", "09" and "05", so with a four-digit year the ID is
                     ' always 12 digits.
-                    If sReturnID.Length = 1 Then sReturnID = "0" & sReturnID
-                    sReturn = sReturn & sReturnID
+                    If sPart.Length = 1 Then sPart = "0" & sPart
+                    sDateID = sDateID & sPart
                 Next
 
-                PushURL = PushURL & "?ID=" & sReturn
+                PushURL = PushURL & "?ID=" & sDateID
             End If
 #End Region
 
@@ -436,13 +434,13 @@ Public Class Form1
             If File.Exists(Disconnecter) And AutoDisconnect = True Then
                 Dim startInfo As New ProcessStartInfo
                 startInfo.FileName = Disconnecter
-                Dim myProcess As Process = Process.Start(startInfo)
+                Process.Start(startInfo)
             End If
         Catch ex As Exception
             If File.Exists(Disconnecter) And AutoDisconnect = True Then
                 Dim startInfo As New ProcessStartInfo
                 startInfo.FileName = Disconnecter
-                Dim myProcess As Process = Process.Start(startInfo)
+                Process.Start(startInfo)
             End If
         End Try
 
@@ -497,7 +495,7 @@ Public Class Form1
             ' 一括ダウンロードを起動する
             Dim startInfo As New ProcessStartInfo
             startInfo.FileName = AllDownloadPath
-            Dim myProcess As Process = Process.Start(startInfo)
+            Process.Start(startInfo)
         End If
 
         ' All three time keys must be in the config as "HH:mm" or "H:mm", such as "07:30" or
@@ -560,11 +558,10 @@ Public Class Form1
         UsrCnfDoc.Load(appConfigPath)
 
         '~~~~~~~~~~~~~~~~~ 設定情報の読み込み ~~~~~~~~~~~~~~~~~~~~~
-        Dim node, node_root As Xml.XmlNode
+        Dim node As Xml.XmlNode
 
 
         ' <add key="" value="" />
-        node_root = UsrCnfDoc("configuration")("appSettings")
         For Each node In UsrCnfDoc("configuration")("appSettings")
 
             ' Child nodes that are not add elements, such as comments, are passed over here.
