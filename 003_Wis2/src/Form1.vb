@@ -52,7 +52,7 @@ Public Class Form1
             "今すぐW+Infoサーバに接続して記事を取得しますか？", "W+Info Snatcher", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                 Dim psi As New ProcessStartInfo
                 psi.FileName = Form3.WIAExecPath
-                Dim p As Process = Process.Start(psi)
+                Process.Start(psi)
 
                 MessageBox.Show("記事の取得が終わってから改めて起動しなおしてください。", "W+Info Snatcher", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 Me.Close()
@@ -309,7 +309,7 @@ Public Class Form1
             "W+Info Snatcher 2", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                 Dim psi As New ProcessStartInfo
                 psi.FileName = Form3.WIAExecPath
-                Dim p As Process = Process.Start(psi)
+                Process.Start(psi)
                 MessageBox.Show("記事の更新が終了してから改めて起動しなおしてください。破損が直らない場合は、W+Infoサーバの一時的な不具合の可能性もありますので、時間をおいて試してみてください。", "W+Info Snatcher 2", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Me.Close()
             Else
@@ -379,13 +379,13 @@ Public Class Form1
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         Dim psi As New ProcessStartInfo
         psi.FileName = Disconnecter
-        Dim p As Process = Process.Start(psi)
+        Process.Start(psi)
     End Sub
 
     Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
         Dim psi As New ProcessStartInfo
         psi.FileName = Form3.WIAExecPath
-        Dim p As Process = Process.Start(psi)
+        Process.Start(psi)
 
         StatusBar1.Text = "W+Infoを更新します。更新完了までお待ちください"
     End Sub
@@ -417,7 +417,7 @@ Public Class Form1
 
         Dim psi As New ProcessStartInfo
         psi.FileName = ReadmePath
-        Dim p As Process = Process.Start(psi)
+        Process.Start(psi)
     End Sub
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
@@ -433,7 +433,7 @@ Public Class Form1
 
         Dim psi As New ProcessStartInfo
         psi.FileName = AllDownloadPath
-        Dim p As Process = Process.Start(psi)
+        Process.Start(psi)
 
         StatusBar1.Text = "詳細記事の一括ダウンロードを開始しました。"
     End Sub
@@ -458,11 +458,10 @@ Public Class Form1
     Private Sub StatusBar_Multithread()
 
         Dim retThread As String = Thread.CurrentThread.Name
-        Dim DelegateResult As IAsyncResult
         Dim SendThread As New Statusbar_Write(AddressOf Statusbar_WriteLine)
         ' The thread name is passed only to satisfy the delegate signature, and
         ' Statusbar_WriteLine ignores it.
-        DelegateResult = Me.BeginInvoke(SendThread, retThread)
+        Me.BeginInvoke(SendThread, retThread)
     End Sub
 
     Private Function Statusbar_WriteLine(ByVal str As String) As Integer
@@ -558,7 +557,7 @@ Public Class Form1
         "（W+Infoの配信を開始するには、まず配信設定で「登録」する必要があります。）", "W+Info Snatcher", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             Dim psi As New ProcessStartInfo
             psi.FileName = "http://signup.w-info.jp/setup/setup.asp"
-            Dim p As Process = Process.Start(psi)
+            Process.Start(psi)
         End If
     End Sub
 End Class

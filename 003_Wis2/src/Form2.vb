@@ -160,17 +160,9 @@ Public Class Form2
     Private Sub TextBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
         Select Case e.KeyCode
             Case Keys.Down
-                If XcrawlFlag = True Then
-                    XcrawlFlag = False
-                Else
-                    XcrawlFlag = False
-                End If
+                XcrawlFlag = False
             Case Keys.Up
-                If XcrawlFlag = True Then
-                    XcrawlFlag = False
-                Else
-                    XcrawlFlag = False
-                End If
+                XcrawlFlag = False
         End Select
         ' Key value 131 arms the larger step only when Form3.XcrawlScrollFlag is set. The flag
         ' then covers a single Up or Down press.
@@ -240,7 +232,6 @@ Public Class Form2
                     Dim node1 As XmlNode
                     Dim pictName As String
                     Dim pictFull As String
-                    Dim pict As Object
                     xmlPict = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
                     For Each node1 In xmlPict
                         ' The url is unescaped before the name is taken, so "%20" becomes a space.
@@ -256,8 +247,7 @@ Public Class Form2
                             If File.Exists(Form1.WorkDir & "\" & pictName) = True Then
                                 ' Opened as a stream, which takes the folder path as File does; GDI+ given the
                                 ' name alone misses a path with "\" under Mono.
-                                pict = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
-                                PictureBox1.Image = pict
+                                PictureBox1.Image = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
                             Else
                                 PictureBox1.Image = My.Resources.yareyare1
                                 PictFlag = False
@@ -309,13 +299,13 @@ Public Class Form2
                         sr.Close()
 
 
-                        Dim asd() As String
+                        Dim DocParts() As String
                         ' Only the text between the first and any second occurrence of this
                         ' DOCTYPE line, matched case-insensitively, is kept. A file without the
                         ' line is kept whole.
-                        asd = Split(source, "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">", -1, CompareMethod.Text)
+                        DocParts = Split(source, "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">", -1, CompareMethod.Text)
                         Dim str As New StringBuilder
-                        str.Insert(0, asd(Math.Min(1, UBound(asd))), 1)
+                        str.Insert(0, DocParts(Math.Min(1, UBound(DocParts))), 1)
                         ' Quoted-printable "=3D" turns back into "=". The next lines turn "=1B"
                         ' into ESC and drop soft line breaks.
                         str.Replace("=3D", "=")
@@ -324,10 +314,10 @@ Public Class Form2
                         str.Replace("=20" & Chr(13) & Chr(10), " ")
 
                         '4つの-------以前がコンテンツ
-                        Dim dedede() As String
+                        Dim Sections() As String
                         Dim contents As String
-                        dedede = Split(str.ToString, "----", -1, CompareMethod.Text)
-                        contents = dedede(0)
+                        Sections = Split(str.ToString, "----", -1, CompareMethod.Text)
+                        contents = Sections(0)
 
 
                         Dim sw As New StreamWriter(Form1.ContentHtml, False, System.Text.Encoding.GetEncoding(932))
@@ -352,8 +342,7 @@ Public Class Form2
                                 File.Copy(Form1.ContentHtml, Form1.ContentHtml2, True)
                                 Dim psi1 As New System.Diagnostics.ProcessStartInfo()
                                 psi1.FileName = Form1.ContentHtml2
-                                Dim p1 As System.Diagnostics.Process = _
-                                    System.Diagnostics.Process.Start(psi1)
+                                System.Diagnostics.Process.Start(psi1)
                             End If
                         End If
                     Else
@@ -371,7 +360,6 @@ Public Class Form2
                     Dim node1 As XmlNode
                     Dim pictName As String
                     Dim pictFull As String
-                    Dim pict As Object
                     xmlPict = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
                     For Each node1 In xmlPict
                         pictFull = System.Uri.UnescapeDataString(node1.InnerText)
@@ -383,8 +371,7 @@ Public Class Form2
                             If File.Exists(Form1.WorkDir & "\" & pictName) = True Then
                                 ' Opened as a stream, which takes the folder path as File does; GDI+ given the
                                 ' name alone misses a path with "\" under Mono.
-                                pict = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
-                                PictureBox1.Image = pict
+                                PictureBox1.Image = New Bitmap(File.OpenRead(Form1.WorkDir & "\" & pictName))
                             Else
                                 PictureBox1.Image = My.Resources.yareyare1
                                 PictFlag = False
@@ -476,13 +463,13 @@ Public Class Form2
                     MenuItem12.Enabled = True
                     WVideoURL = wmvURL(1)
                 ElseIf Regex.IsMatch(node.InnerText, "^Type%3ATopic.*") Then
-                    Dim ooo() As String
-                    ooo = Split(node.InnerText, "\r\n")
+                    Dim TopicParts() As String
+                    TopicParts = Split(node.InnerText, "\r\n")
                     ' Segment 0, the Type header, is dropped. The rest are rejoined with the same
                     ' literal marker. Example: "Type%3ATopic\r\nA\r\nB" gives "\r\nA\r\nB" before
                     ' the prefix.
-                    For j As Integer = 1 To ooo.Length - 1
-                        listDescription = listDescription & "\r\n" & ooo(j)
+                    For j As Integer = 1 To TopicParts.Length - 1
+                        listDescription = listDescription & "\r\n" & TopicParts(j)
                     Next j
                     listDescription = "≪おしらせ≫" & listDescription
                 Else
@@ -512,8 +499,7 @@ Public Class Form2
         End If
         listDescCon.Insert(listDescCon.Length, "(" & listDescription & ")", 1)
         '最終かつ唯一の処理
-        Dim listDescContents As String = listDescCon.ToString
-        TextBox1.Text = listDescContents
+        TextBox1.Text = listDescCon.ToString
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
@@ -610,10 +596,9 @@ Public Class Form2
                 'デフォはSJIS
                 Dim enc As Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
 
-                Dim url As String = href
                 System.Threading.Thread.Sleep(500)
 
-                Dim request As WebRequest = WebRequest.Create(url)
+                Dim request As WebRequest = WebRequest.Create(href)
                 ' GetResponse is synchronous, so the screen does not respond until the whole page
                 ' arrives.
                 Dim response As WebResponse = request.GetResponse()
@@ -646,8 +631,7 @@ Public Class Form2
                     Dim psi1 As New System.Diagnostics.ProcessStartInfo()
                     'ファイル名
                     psi1.FileName = Form1.Disconnecter
-                    Dim p1 As System.Diagnostics.Process = _
-                        System.Diagnostics.Process.Start(psi1)
+                    System.Diagnostics.Process.Start(psi1)
 
                 End If
             End If
@@ -694,8 +678,7 @@ Public Class Form2
                 Dim psi As New System.Diagnostics.ProcessStartInfo()
                 '実行するファイル名(フルパスでも可）
                 psi.FileName = href
-                Dim p As System.Diagnostics.Process = _
-                    System.Diagnostics.Process.Start(psi)
+                System.Diagnostics.Process.Start(psi)
             End If
         End If
     End Sub
@@ -703,7 +686,6 @@ Public Class Form2
     Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
         Dim index As Integer
         Dim listDescCon As New StringBuilder
-        Dim listDescContents As String
         Dim listDescription As String = Nothing
 
         index = ComboBox1.SelectedIndex + 1
@@ -728,23 +710,20 @@ Public Class Form2
             listDescription = "更新日時情報なし"
         End If
         listDescCon.Insert(listDescCon.Length, "(" & listDescription & ")", 1)
-        listDescContents = listDescCon.ToString()
-        TextBox1.Text = listDescContents
+        TextBox1.Text = listDescCon.ToString()
         ' The saved file is kept, so the next selection of this item shows the downloaded text
         ' again.
         MenuItem6.Enabled = False
     End Sub
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
-        Dim index As Integer = ComboBox1.SelectedIndex + 1
         Dim psi As New System.Diagnostics.ProcessStartInfo()
         ' The body is the whole text box, including the title and date lines. Both fields are
         ' percent-encoded, so that "&", "#" and line breaks stay inside them.
         psi.FileName = "mailto:?subject=" & _
             Uri.EscapeDataString(ComboBox1.SelectedItem.ToString()) & _
             "&body=" & Uri.EscapeDataString(TextBox1.Text)
-        Dim p As System.Diagnostics.Process = _
-            System.Diagnostics.Process.Start(psi)
+        System.Diagnostics.Process.Start(psi)
     End Sub
 
     Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
@@ -755,24 +734,22 @@ Public Class Form2
         Dim psi1 As New System.Diagnostics.ProcessStartInfo()
         'ファイル名
         psi1.FileName = Form1.DownloadCache
-        Dim p1 As System.Diagnostics.Process = _
-            System.Diagnostics.Process.Start(psi1)
+        System.Diagnostics.Process.Start(psi1)
     End Sub
 
     Private Sub MenuItem12_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem12.Click
         Try
             Dim wmvURL As String
             wmvURL = System.Uri.UnescapeDataString(WVideoURL)
-            Dim uu() As String
+            Dim UrlParts() As String
             ' The text after the first "URL:", matched case-insensitively, is passed to the
-            ' player. Without that marker, uu(1) throws and the message is shown.
-            uu = Split(wmvURL, "URL:", -1, CompareMethod.Text)
-            wmvURL = uu(1)
+            ' player. Without that marker, UrlParts(1) throws and the message is shown.
+            UrlParts = Split(wmvURL, "URL:", -1, CompareMethod.Text)
+            wmvURL = UrlParts(1)
             Dim psi As New System.Diagnostics.ProcessStartInfo()
             psi.FileName = "\Windows\wmplayer.exe"
             psi.Arguments = wmvURL
-            Dim p As System.Diagnostics.Process = _
-                System.Diagnostics.Process.Start(psi)
+            System.Diagnostics.Process.Start(psi)
         Catch ee As Exception
             MessageBox.Show("URLが展開できませんでした。", "おしらせ", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
@@ -817,8 +794,8 @@ Public Class Form2
     Private Sub HTMLConv(ByRef strHTML As String)
         Try
             Dim ssr As New StringReader(strHTML)
-            Dim director As String = ""
-            Dim tropes As String = vbCrLf
+            Dim nextLines As String = ""
+            Dim story As String = vbCrLf
             Dim line As String
 
 
@@ -827,19 +804,19 @@ Public Class Form2
                 If Not line = Nothing Then
                     If line.StartsWith(" ") Or line.StartsWith("<") Or line.StartsWith(Chr(9)) Then
                     Else
-                        tropes = tropes & line
-                        director = ssr.ReadLine() + ssr.ReadLine()
+                        story = story & line
+                        nextLines = ssr.ReadLine() + ssr.ReadLine()
                         Exit While
                     End If
                 End If
             End While
 
-            Dim ss() As String = Split(tropes, "<div align=""center"">", -1, CompareMethod.Text)
-            tropes = ss(0) & director
-            tropes = tropes.Replace("<div class=""box-news-cp2"">", vbCrLf)
-            tropes = tropes.Replace("</div></td>", "")
-            tropes = tropes.Replace("<br>", vbCrLf)
-            strHTML = tropes & vbCrLf & vbCrLf
+            Dim ss() As String = Split(story, "<div align=""center"">", -1, CompareMethod.Text)
+            story = ss(0) & nextLines
+            story = story.Replace("<div class=""box-news-cp2"">", vbCrLf)
+            story = story.Replace("</div></td>", "")
+            story = story.Replace("<br>", vbCrLf)
+            strHTML = story & vbCrLf & vbCrLf
 
 
         Catch ex As Exception

@@ -50,28 +50,22 @@ Class PowerState
     As Integer
     End Function
     Public Sub PowerOn()
-        Dim ok As Boolean = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-        Dim Ret As Integer
-        ' 65536 is PowerStateFlag.POWER_STATE_ON and 4096 is PowerRequirement.POWER_FORCE. With no
-        ' state name, the flag alone selects the state.
-        Ret = SetSystemPowerState(Nothing, 65536, 4096)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+        ' With no state name, the flag alone selects the state.
+        SetSystemPowerState(Nothing, PowerStateFlag.POWER_STATE_ON, PowerRequirement.POWER_FORCE)
         ' The unattended-mode request is released again once the state is set.
-        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub SystemReset()
-        Dim ok As Boolean = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-        Dim Ret As Integer
-        ' 8388608 is POWER_STATE_RESET, forced with POWER_FORCE (4096).
-        Ret = SetSystemPowerState(Nothing, 8388608, 4096)
-        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+        SetSystemPowerState(Nothing, PowerStateFlag.POWER_STATE_RESET, PowerRequirement.POWER_FORCE)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub Standby()
-        Dim ok As Boolean = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-        Dim Ret As Integer
-        ' 2097152 is POWER_STATE_SUSPEND, forced with POWER_FORCE (4096).
-        Ret = SetSystemPowerState(Nothing, 2097152, 4096)
-        ok = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+        SetSystemPowerState(Nothing, PowerStateFlag.POWER_STATE_SUSPEND, PowerRequirement.POWER_FORCE)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 End Class
