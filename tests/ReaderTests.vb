@@ -239,6 +239,32 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
+    Public Sub WithRightOpeningEnterInTheTitleListChangesNothingAndLeftClosesOnTheRow()
+        Dim list As Wis2.Form1 = OpenReader()
+        list.ListBox1.SelectedIndex = 3
+        ' Dispose drops this Form3, so the next test starts with the flag off again.
+        Forms.Form3.RLChangeFlag = True
+        Dim article As Wis2.Form2 = Forms.Form2
+        Dim afterEnter As DialogResult
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Dim m As Message = Message.Create(article.ComboBox1.Handle, &H102, New IntPtr(13), IntPtr.Zero)
+                               GetType(ComboBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(article.ComboBox1, New Object() {m})
+                               afterEnter = article.DialogResult
+                               Fixture.Raise(article, "ComboBox1_KeyDown", New KeyEventArgs(Keys.Left))
+                           End Sub
+        t.Start()
+        Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(Keys.Right))
+        Fixture.Raise(article, "Form2_Deactivate")
+
+        Assert.Equal(DialogResult.None, afterEnter)
+        Assert.Equal(3, list.ListBox1.SelectedIndex)
+        Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(Keys.Up))
+        Assert.Equal(2, list.ListBox1.SelectedIndex)
+    End Sub
+
+    <Fact>
     Public Sub TextKeysMoveTheCaretByDescriptionAmountAndOnceByTheCrawlAmount()
         OpenReader()
         Dim article As Wis2.Form2 = OpenArticle(1)

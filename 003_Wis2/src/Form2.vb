@@ -90,14 +90,14 @@ Public Class Form2
     End Sub
 
     Private Sub ComboBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBox1.KeyPress
-        If Form3.RLChangeFlag = False Then
-            If e.KeyChar = Chr(13) Then
+        If e.KeyChar = Chr(13) Then
+            If Form3.RLChangeFlag = False Then
                 DialogResult = DialogResult.OK
                 Me.Close()
-                ' Handled, so that the combo's text box does not take the Enter and clear the
-                ' selection that Form2_Deactivate hands to Form1's list.
-                e.Handled = True
             End If
+            ' Handled in both modes, so that the combo's text box does not take the Enter and
+            ' clear the selection that Form2_Deactivate hands to Form1's list.
+            e.Handled = True
         End If
     End Sub
 
