@@ -217,19 +217,25 @@ Public Class ReaderTests
         Assert.Equal(0, list.ListBox1.SelectedIndex)
     End Sub
 
-    <Fact>
-    Public Sub EnterInTheTitleListClosesTheArticleOnItsRow()
-        Dim list As Wis2.Form1 = OpenReader()
-        list.ListBox1.SelectedIndex = 3
-        Dim article As Wis2.Form2 = Forms.Form2
-        ' The Enter reaches the open article as the display delivers it: a WM_CHAR to the combo.
+    ''' <summary>Once the article screen shows, delivers an Enter to its title combo as the display
+    ''' does, a WM_CHAR 13, then runs what follows.</summary>
+    Private Shared Sub EnterInTheTitleListWhenShown(ByVal article As Wis2.Form2, Optional ByVal after As Action = Nothing)
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
                                t.Stop()
                                Dim m As Message = Message.Create(article.ComboBox1.Handle, &H102, New IntPtr(13), IntPtr.Zero)
                                GetType(ComboBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(article.ComboBox1, New Object() {m})
+                               If after IsNot Nothing Then after()
                            End Sub
         t.Start()
+    End Sub
+
+    <Fact>
+    Public Sub EnterInTheTitleListClosesTheArticleOnItsRow()
+        Dim list As Wis2.Form1 = OpenReader()
+        list.ListBox1.SelectedIndex = 3
+        Dim article As Wis2.Form2 = Forms.Form2
+        EnterInTheTitleListWhenShown(article)
         Fixture.Raise(list, "ListBox1_KeyPress", New KeyPressEventArgs(Chr(13)))
         Fixture.Raise(article, "Form2_Deactivate")
 
@@ -246,15 +252,10 @@ Public Class ReaderTests
         Forms.Form3.RLChangeFlag = True
         Dim article As Wis2.Form2 = Forms.Form2
         Dim afterEnter As DialogResult
-        Dim t As New Timer With {.Interval = 300}
-        AddHandler t.Tick, Sub()
-                               t.Stop()
-                               Dim m As Message = Message.Create(article.ComboBox1.Handle, &H102, New IntPtr(13), IntPtr.Zero)
-                               GetType(ComboBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(article.ComboBox1, New Object() {m})
-                               afterEnter = article.DialogResult
-                               Fixture.Raise(article, "ComboBox1_KeyDown", New KeyEventArgs(Keys.Left))
-                           End Sub
-        t.Start()
+        EnterInTheTitleListWhenShown(article, Sub()
+                                                  afterEnter = article.DialogResult
+                                                  Fixture.Raise(article, "ComboBox1_KeyDown", New KeyEventArgs(Keys.Left))
+                                              End Sub)
         Fixture.Raise(list, "ListBox1_KeyDown", New KeyEventArgs(Keys.Right))
         Fixture.Raise(article, "Form2_Deactivate")
 
